@@ -1648,7 +1648,7 @@ kantenRichtung:
             [integer] = Math.Round(UBound(rowParticleName) / 2)
             mod2 = -1
         Else
-            [integer] = Math.Round(UBound(rowParticleName) / 2)
+            [integer] = UBound(rowParticleName) \ 2
             mod2 = [integer] + 1
         End If
 
@@ -1832,7 +1832,7 @@ kantenRichtung:
             demswrite.WriteLine("// Dim.-Z - min / max:   " & Me.P(infoZmin) & " / " & Me.P(infoZmax))
             demswrite.WriteLine("")
             demswrite.WriteLine("// First ID:             " & startID)
-            demswrite.WriteLine("// Last ID:              " & startID + ((UBound(ndIDList) + 1) / (UBound(rowParticleName) + 1)) - 1)
+            demswrite.WriteLine("// Last ID:              " & startID + UBound(ndIDList))
         Else
             demswrite.WriteLine("// Rope is endless:      " & infoEndless)
             demswrite.WriteLine("")
