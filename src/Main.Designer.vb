@@ -396,7 +396,7 @@ Partial Class Main
         'RadioButton_Names_Alternating
         '
         Me.RadioButton_Names_Alternating.AutoSize = True
-        Me.RadioButton_Names_Alternating.Location = New System.Drawing.Point(250, 78)
+        Me.RadioButton_Names_Alternating.Location = New System.Drawing.Point(270, 78)
         Me.RadioButton_Names_Alternating.Name = "RadioButton_Names_Alternating"
         Me.RadioButton_Names_Alternating.TabIndex = 10
         Me.RadioButton_Names_Alternating.Text = "alternating"
@@ -405,7 +405,7 @@ Partial Class Main
         'RadioButton_Names_Different
         '
         Me.RadioButton_Names_Different.AutoSize = True
-        Me.RadioButton_Names_Different.Location = New System.Drawing.Point(370, 78)
+        Me.RadioButton_Names_Different.Location = New System.Drawing.Point(390, 78)
         Me.RadioButton_Names_Different.Name = "RadioButton_Names_Different"
         Me.RadioButton_Names_Different.TabIndex = 11
         Me.RadioButton_Names_Different.Text = "different"
