@@ -101,7 +101,7 @@ Public Class ConversionTests
         ' CR LF line ends and exponent form in the file, a decimal comma in the window.
         Dim window = NewWindow()
         window.TextBox_Velocity.Text = " 1,5 "
-        Dim stl = Grid(5, 3, False, Function(i, j) New Double() {10 * i, 8 * j, 0}).Replace(" 0" & vbLf, " 0.0e+00" & vbLf).Replace(vbLf, vbCrLf)
+        Dim stl = FlatBelt(5, 3).Replace(" 0" & vbLf, " 0.0e+00" & vbLf).Replace(vbLf, vbCrLf)
         Dim lines = Convert(window, stl)
 
         Assert.Equal(15, Particles(lines).Length)
