@@ -1657,7 +1657,8 @@ kantenRichtung:
             If pp(count).direction = 1 Then
                 If length > infoMaxDehnungDir1 Or infoMaxDehnungDir1 = -1 Then
                     infoMaxDehnungDir1 = length
-                ElseIf length < infoMinDehnungDir1 Or infoMinDehnungDir1 = -1 Then
+                End If
+                If length < infoMinDehnungDir1 Or infoMinDehnungDir1 = -1 Then
                     infoMinDehnungDir1 = length
                 End If
 
@@ -1665,9 +1666,10 @@ kantenRichtung:
                     infoLenEdge1 += length
                 ElseIf nd(pp(count).p1id).row = UBound(rowParticleName) Then
                     infoLenEdge2 += length
+                End If
 
                     'Mache alle Punkte die sich in der Mitte aufhalten
-                ElseIf nd(pp(count).p1id).row = [integer] Then
+                If nd(pp(count).p1id).row = [integer] Then
                     infoLenMiddle += length
                 ElseIf nd(pp(count).p1id).row = mod2 Then
                     infoLenMiddle += length
@@ -1682,7 +1684,8 @@ kantenRichtung:
             ElseIf pp(count).direction = 2 Then
                 If length > infoMaxDehnungDir2 Or infoMaxDehnungDir2 = -1 Then
                     infoMaxDehnungDir2 = length
-                ElseIf length < infoMinDehnungDir2 Or infoMinDehnungDir2 = -1 Then
+                End If
+                If length < infoMinDehnungDir2 Or infoMinDehnungDir2 = -1 Then
                     infoMinDehnungDir2 = length
                 End If
             End If

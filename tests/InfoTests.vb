@@ -16,5 +16,6 @@ Public Class InfoTests
 
         Assert.Equal("50", Header(lines, "// Length - edge 1:"))
         Assert.Equal("50", Header(lines, "// Length - middle:"))
+        Assert.Equal("30", Header(Convert(NewWindow(), FlatBelt(4, 2)), "// Length - middle:"))
     End Sub
 End Class
