@@ -1247,13 +1247,13 @@ kantenRichtung:
             If LaengeVektor(BasisVektoren(1)) > 0 And LaengeVektor(BasisVektoren(2)) > 0 Then ovec1 = VektorPlusVektor(ovec1, VektorKreuzVektor(BasisVektoren(1), BasisVektoren(2)))
             If LaengeVektor(BasisVektoren(2)) > 0 And LaengeVektor(BasisVektoren(3)) > 0 Then ovec1 = VektorPlusVektor(ovec1, VektorKreuzVektor(BasisVektoren(2), BasisVektoren(3)))
             If LaengeVektor(BasisVektoren(3)) > 0 And LaengeVektor(BasisVektoren(0)) > 0 Then ovec1 = VektorPlusVektor(ovec1, VektorKreuzVektor(BasisVektoren(3), BasisVektoren(0)))
-            quat = Vector3.Normalize(New Vector3(ovec1.X, ovec1.Y, ovec1.Z))
+            quat = Vector3.Normalize(ovec1)
             ovec1 = NormV(ovec1)
 
             ' At the end of an open row there is no forward length edge, so the backward one is
             ' turned half a circle about the normal to take its place.
             If (BasisVektoren(0).X = 0) And (BasisVektoren(0).Y = 0) And (BasisVektoren(0).Z = 0) Then
-                tmpVector2 = New Vector3(BasisVektoren(2).X, BasisVektoren(2).Y, BasisVektoren(2).Z)
+                tmpVector2 = BasisVektoren(2)
                 Dim tmpQuaternion As Quaternion = Quaternion.CreateFromAxisAngle(quat, Math.PI)
                 tmpVector2 = Vector3.Transform(tmpVector2, tmpQuaternion)
                 BasisVektoren(0).X = tmpVector2.X
@@ -1275,12 +1275,11 @@ kantenRichtung:
             ' vektorSummeLen becomes their mean length.
             For count2 = 1 To UBound(BasisVektoren)
                 If Not ((BasisVektoren(count2).X = 0) And (BasisVektoren(count2).Y = 0) And (BasisVektoren(count2).Z = 0)) Then
-                    tmpVector2 = New Vector3(BasisVektoren(count2).X, BasisVektoren(count2).Y, BasisVektoren(count2).Z)
+                    tmpVector2 = BasisVektoren(count2)
                     Dim tmpQuaternion As Quaternion = Quaternion.CreateFromAxisAngle(quat, -Math.PI * (count2 / 2))
                     tmpVector2 = Vector3.Transform(tmpVector2, tmpQuaternion)
 
-                    ovec3 = New Vector3(tmpVector2.X, tmpVector2.Y, tmpVector2.Z)
-                    vektorSumme = VektorPlusVektor(vektorSumme, ovec3)
+                    vektorSumme = VektorPlusVektor(vektorSumme, tmpVector2)
                     vektorSummeLen = vektorSummeLen + LaengeVektor(BasisVektoren(count2))
                     anzahlVektor = anzahlVektor + 1
                 End If
@@ -1320,7 +1319,7 @@ kantenRichtung:
         Dim count As Long
 
         For count = 0 To UBound(nd)
-            nd(count).orientationQuaternion = GetRotationTo(New Vector3(nd(count).orientationVektor1.X, nd(count).orientationVektor1.Y, nd(count).orientationVektor1.Z), New Vector3(nd(count).orientationVektor2.X, nd(count).orientationVektor2.Y, nd(count).orientationVektor2.Z))
+            nd(count).orientationQuaternion = GetRotationTo(nd(count).orientationVektor1, nd(count).orientationVektor2)
         Next
     End Sub
 
@@ -1369,13 +1368,9 @@ kantenRichtung:
 
         Dim q2 As Quaternion
         If yAxis0.Equals(yNew) Then
-            Dim angle As Double = 0
-            Dim axis = xNew
-            q2 = Quaternion.CreateFromAxisAngle(axis, angle)
+            q2 = Quaternion.CreateFromAxisAngle(xNew, 0)
         ElseIf Vector3.Negate(yAxis0).Equals(yNew) Then
-            Dim angle As Double = Math.PI
-            Dim axis = xNew
-            q2 = Quaternion.CreateFromAxisAngle(axis, angle)
+            q2 = Quaternion.CreateFromAxisAngle(xNew, Math.PI)
         Else
             Dim angle As Double = Math.Acos(Vector3.Dot(yAxis0, yNew))
             ' Same guard as for q1: close to 0 or 180 degrees, the rotation first turns a quarter
@@ -1923,9 +1918,9 @@ kantenRichtung:
                     ' before both are divided by unitConvert. Rest lengths are therefore in file
                     ' units.
                     If pp(ppIDListEinzel).direction = 1 Then
-                        pVector2 = VektorPlusVektor(pVector, SkalarMalV(1 * Me.laengeBondDir1, nd(pp(ppIDListEinzel).p1id).orientationVektor1))
+                        pVector2 = VektorPlusVektor(pVector, SkalarMalV(Me.laengeBondDir1, nd(pp(ppIDListEinzel).p1id).orientationVektor1))
                     ElseIf pp(ppIDListEinzel).direction = 2 Then
-                        pVector2 = VektorPlusVektor(pVector, SkalarMalV(1 * Me.laengeBondDir2, nd(pp(ppIDListEinzel).p1id).orientationVektor2))
+                        pVector2 = VektorPlusVektor(pVector, SkalarMalV(Me.laengeBondDir2, nd(pp(ppIDListEinzel).p1id).orientationVektor2))
                     End If
 
                     pquat = nd(pp(ppIDListEinzel).p1id).orientationQuaternion
@@ -2093,8 +2088,8 @@ kantenRichtung:
     Private Function VektorenOnSameSide(v1 As Vector3, v2 As Vector3) As Boolean
         Dim vs, vu, vt As Vector3
         vs = SkalarMalV(VMalV(v1, v2) / AbsVsq(v1), v1)
-        vu = Vector3.Normalize(New Vector3(vs.X, vs.Y, vs.Z))
-        vt = Vector3.Normalize(New Vector3(v1.X, v1.Y, v1.Z))
+        vu = Vector3.Normalize(vs)
+        vt = Vector3.Normalize(v1)
         If vt.X <= vu.X + 0.01 And vt.X >= vu.X - 0.01 And vt.Y <= vu.Y + 0.01 And vt.Y >= vu.Y - 0.01 And vt.Z <= vu.Z + 0.01 And vt.Z >= vu.Z - 0.01 Then
             VektorenOnSameSide = True
         Else
