@@ -181,7 +181,7 @@ Public Class Gen
     Private Sub FileToVertex()
         Dim zeilen() As String
         Dim count As Integer
-        Dim VertexTemp(3) As String
+        Dim VertexTemp() As String
 
         zeilen = Split(My.Computer.FileSystem.ReadAllText(pfadOpen).ToLower, "facet normal ")
 
@@ -208,10 +208,10 @@ Public Class Gen
             ' values. The message is shown and reading continues.
             If UBound(VertexTemp) = 3 Then
                 With vx(count - 1)
-                    .facetNormal = GetVektor(Right(VertexTemp(0), Len(VertexTemp(0))))
-                    .p1 = GetVektor(Right(VertexTemp(1), Len(VertexTemp(1))))
-                    .p2 = GetVektor(Right(VertexTemp(2), Len(VertexTemp(2))))
-                    .p3 = GetVektor(Right(VertexTemp(3), Len(VertexTemp(3))))
+                    .facetNormal = GetVektor(VertexTemp(0))
+                    .p1 = GetVektor(VertexTemp(1))
+                    .p2 = GetVektor(VertexTemp(2))
+                    .p3 = GetVektor(VertexTemp(3))
                 End With
             Else
                 MsgBox("Ein Vertex enthält nicht alle Informationen - facet normal + 3x vertex-points")
