@@ -1633,18 +1633,18 @@ kantenRichtung:
         End If
 
         Dim length As Double
-        Dim [integer] As Integer
-        Dim mod2 As Integer
+        Dim middleRow As Integer
+        Dim secondMiddleRow As Integer
 
-        ' With an odd row count the single middle row is [integer]; 5 rows give row 2, and mod2 =
-        ' -1 matches no row. With an even count two rows are summed, and the sum is halved at the
-        ' end.
+        ' With an odd row count the single middle row is middleRow; 5 rows give row 2, and
+        ' secondMiddleRow = -1 matches no row. With an even count two rows are summed, and the sum is
+        ' halved at the end.
         If (UBound(rowParticleName) + 1) Mod 2 > 0 Then
-            [integer] = Math.Round(UBound(rowParticleName) / 2)
-            mod2 = -1
+            middleRow = Math.Round(UBound(rowParticleName) / 2)
+            secondMiddleRow = -1
         Else
-            [integer] = UBound(rowParticleName) \ 2
-            mod2 = [integer] + 1
+            middleRow = UBound(rowParticleName) \ 2
+            secondMiddleRow = middleRow + 1
         End If
 
         For count = 0 To UBound(pp)
@@ -1663,10 +1663,10 @@ kantenRichtung:
                     infoLenEdge2 += length
                 End If
 
-                    'Mache alle Punkte die sich in der Mitte aufhalten
-                If nd(pp(count).p1id).row = [integer] Then
+                'Mache alle Punkte die sich in der Mitte aufhalten
+                If nd(pp(count).p1id).row = middleRow Then
                     infoLenMiddle += length
-                ElseIf nd(pp(count).p1id).row = mod2 Then
+                ElseIf nd(pp(count).p1id).row = secondMiddleRow Then
                     infoLenMiddle += length
                 End If
 
@@ -1685,7 +1685,7 @@ kantenRichtung:
                 End If
             End If
         Next
-        If mod2 <> -1 Then
+        If secondMiddleRow <> -1 Then
             infoLenMiddle /= 2
         End If
 
