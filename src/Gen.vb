@@ -1199,7 +1199,7 @@ kantenRichtung:
         Dim count2 As Integer
         Dim BasisVektoren(3) As Vector3
         Dim ovec1, ovec3 As Vector3
-        Dim quat As Vector3
+        Dim normalAxis As Vector3
         Dim ovec2 As Vector3
         Dim tmpVector2 As Vector3
         Dim anzahlVektor As Integer
@@ -1247,14 +1247,14 @@ kantenRichtung:
             If LaengeVektor(BasisVektoren(1)) > 0 And LaengeVektor(BasisVektoren(2)) > 0 Then ovec1 = VektorPlusVektor(ovec1, VektorKreuzVektor(BasisVektoren(1), BasisVektoren(2)))
             If LaengeVektor(BasisVektoren(2)) > 0 And LaengeVektor(BasisVektoren(3)) > 0 Then ovec1 = VektorPlusVektor(ovec1, VektorKreuzVektor(BasisVektoren(2), BasisVektoren(3)))
             If LaengeVektor(BasisVektoren(3)) > 0 And LaengeVektor(BasisVektoren(0)) > 0 Then ovec1 = VektorPlusVektor(ovec1, VektorKreuzVektor(BasisVektoren(3), BasisVektoren(0)))
-            quat = Vector3.Normalize(ovec1)
+            normalAxis = Vector3.Normalize(ovec1)
             ovec1 = NormV(ovec1)
 
             ' At the end of an open row there is no forward length edge, so the backward one is
             ' turned half a circle about the normal to take its place.
             If (BasisVektoren(0).X = 0) And (BasisVektoren(0).Y = 0) And (BasisVektoren(0).Z = 0) Then
                 tmpVector2 = BasisVektoren(2)
-                Dim tmpQuaternion As Quaternion = Quaternion.CreateFromAxisAngle(quat, Math.PI)
+                Dim tmpQuaternion As Quaternion = Quaternion.CreateFromAxisAngle(normalAxis, Math.PI)
                 tmpVector2 = Vector3.Transform(tmpVector2, tmpQuaternion)
                 BasisVektoren(0).X = tmpVector2.X
                 BasisVektoren(0).Y = tmpVector2.Y
@@ -1276,7 +1276,7 @@ kantenRichtung:
             For count2 = 1 To UBound(BasisVektoren)
                 If Not ((BasisVektoren(count2).X = 0) And (BasisVektoren(count2).Y = 0) And (BasisVektoren(count2).Z = 0)) Then
                     tmpVector2 = BasisVektoren(count2)
-                    Dim tmpQuaternion As Quaternion = Quaternion.CreateFromAxisAngle(quat, -Math.PI * (count2 / 2))
+                    Dim tmpQuaternion As Quaternion = Quaternion.CreateFromAxisAngle(normalAxis, -Math.PI * (count2 / 2))
                     tmpVector2 = Vector3.Transform(tmpVector2, tmpQuaternion)
 
                     vektorSumme = VektorPlusVektor(vektorSumme, tmpVector2)
