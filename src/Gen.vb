@@ -1481,17 +1481,17 @@ kantenRichtung:
         nd(startNode).id = 0
         nextNd = startNode
 
-        Dim arrayCounter As Long
-        arrayCounter = 0
-        Dim arrayCounter2 As Integer
+        Dim ndCounter As Long
+        ndCounter = 0
+        Dim rowCounter As Integer
 
         Do
             thisNd = nextNd
-            arrayCounter2 = 0
-            nd(thisNd).row = arrayCounter2
-            arrayCounter2 += 1
-            nd(thisNd).id = arrayCounter
-            arrayCounter = arrayCounter + 1
+            rowCounter = 0
+            nd(thisNd).row = rowCounter
+            rowCounter += 1
+            nd(thisNd).id = ndCounter
+            ndCounter = ndCounter + 1
 
             'Startpunkt brauch anderen vektor checker, deswegen erst aufgeteilt...
             Do
@@ -1506,19 +1506,19 @@ kantenRichtung:
                         If rowParticleName(0) <> -1 Then
                             Exit Do
                         Else
-                            ' The first column fixes the row count at arrayCounter2, so row
-                            ' indices run from 0 to arrayCounter2 - 1.
-                            ReDim rowParticleName(arrayCounter2 - 1)
+                            ' The first column fixes the row count at rowCounter, so row
+                            ' indices run from 0 to rowCounter - 1.
+                            ReDim rowParticleName(rowCounter - 1)
                             Exit Do
                         End If
                     End If
                 Next
 
                 thisNd = pp(nd(thisNd).ppid(count)).p2id
-                nd(thisNd).row = arrayCounter2
-                arrayCounter2 += 1
-                nd(thisNd).id = arrayCounter
-                arrayCounter = arrayCounter + 1
+                nd(thisNd).row = rowCounter
+                rowCounter += 1
+                nd(thisNd).id = ndCounter
+                ndCounter = ndCounter + 1
             Loop
 
             For count = 0 To UBound(nd(nextNd).ppid)
