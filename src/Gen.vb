@@ -650,8 +650,8 @@ Public Class Gen
         Dim count2 As Long
         Dim count3 As Long
         Dim ppDir1() As Long
-        Dim ngOther As Boolean
-        Dim tsOther As Boolean
+        Dim p1Listed As Boolean
+        Dim p2Listed As Boolean
         Dim ndheighbors() As Long
         Dim count4 As Long
         Dim ppDir0() As Long
@@ -670,25 +670,25 @@ Public Class Gen
         'nd[] Alle Punkte die nicht am Anfang oder am Ende sind
         ReDim ndheighbors(0)
         For count = 0 To UBound(ppDir1)
-            ngOther = False
-            tsOther = False
+            p1Listed = False
+            p2Listed = False
             For count2 = 0 To UBound(ndheighbors) - 1
-                If Not ngOther Then
+                If Not p1Listed Then
                     If ndheighbors(count) = pp(ppDir1(count)).p1id Then
-                        ngOther = True
+                        p1Listed = True
                     End If
                 End If
-                If Not tsOther Then
+                If Not p2Listed Then
                     If ndheighbors(count) = pp(ppDir1(count)).p2id Then
-                        tsOther = True
+                        p2Listed = True
                     End If
                 End If
             Next count2
-            If Not ngOther Then
+            If Not p1Listed Then
                 ndheighbors(UBound(ndheighbors)) = pp(ppDir1(count)).p1id
                 ReDim Preserve ndheighbors(UBound(ndheighbors) + 1)
             End If
-            If Not tsOther Then
+            If Not p2Listed Then
                 ndheighbors(UBound(ndheighbors)) = pp(ppDir1(count)).p2id
                 ReDim Preserve ndheighbors(UBound(ndheighbors) + 1)
             End If
