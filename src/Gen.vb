@@ -569,7 +569,7 @@ Public Class Gen
                 pp(nd(FirstPoint(count)).ppid(1)).direction = 2
                 If switchDir = True Then
                     pp(nd(FirstPoint(count)).ppid(0)).direction = 2
-                    pp(Me.nd(FirstPoint(count)).ppid(1)).direction = 1
+                    pp(nd(FirstPoint(count)).ppid(1)).direction = 1
                 End If
                 startNode = FirstPoint(count)
                 CalculateRow(FirstPoint(count))
@@ -1172,11 +1172,11 @@ kantenRichtung:
         'Letzten Punkt erzeugen wenn wir die drei PP schon haben
         If pp(kante1).direction = 1 And UBound(pp(kante1).vxid) = 0 Then
             pp(kante1).fertig = True
-            If Not lastRow Then lastRow = True
+            lastRow = True
             Exit Sub
         ElseIf pp(kante2).direction = 1 And UBound(pp(kante2).vxid) = 0 Then
             pp(kante2).fertig = True
-            If Not lastRow Then lastRow = True
+            lastRow = True
             Exit Sub
         End If
     End Sub
